@@ -206,7 +206,7 @@ Public Class frmMain
                         ' program that keeps running holds this handler here.
                         Dim resFromApp As String = sOut.ReadToEnd()
 
-                        If myProcess.HasExited = False Then myProcess.Kill()
+                        If Not myProcess.WaitForExit(1000) Then myProcess.Kill()
                         sIn.Close()
                         sOut.Close()
                         sErr.Close()
