@@ -333,6 +333,7 @@ Public Class frmMain
         Select Case CurrentDoing
             Case Doing.editCommands
                 txtFile.SaveFile(FILE_CMDS, RichTextBoxStreamType.PlainText)
+                loadCommands()
                 updateGrammarFile()
                 loadRecoCommands()
             Case Doing.editCfg
