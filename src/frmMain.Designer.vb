@@ -31,6 +31,7 @@ Partial Class frmMain
         Me.lblCancel = New System.Windows.Forms.LinkLabel()
         Me.pnlEdit = New System.Windows.Forms.FlowLayoutPanel()
         Me.lblEditCfg = New System.Windows.Forms.LinkLabel()
+        Me.lblEditMusicPlaylist = New System.Windows.Forms.LinkLabel()
         Me.cmbVoices = New System.Windows.Forms.ComboBox()
         Me.lblCommand = New System.Windows.Forms.Label()
         Me.pctLogoFenrara = New System.Windows.Forms.PictureBox()
@@ -120,6 +121,7 @@ Partial Class frmMain
         '
         Me.pnlEdit.Controls.Add(Me.lblEditCommands)
         Me.pnlEdit.Controls.Add(Me.lblEditCfg)
+        Me.pnlEdit.Controls.Add(Me.lblEditMusicPlaylist)
         Me.pnlEdit.Controls.Add(Me.lblSave)
         Me.pnlEdit.Controls.Add(Me.lblCancel)
         Me.pnlEdit.Controls.Add(Me.cmbVoices)
@@ -142,6 +144,19 @@ Partial Class frmMain
         Me.lblEditCfg.TabIndex = 9
         Me.lblEditCfg.TabStop = True
         Me.lblEditCfg.Text = "Edit Configuration"
+        '
+        'lblEditMusicPlaylist
+        '
+        Me.lblEditMusicPlaylist.AutoSize = True
+        Me.lblEditMusicPlaylist.Font = New System.Drawing.Font("Verdana", 9.75!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lblEditMusicPlaylist.LinkColor = System.Drawing.Color.White
+        Me.lblEditMusicPlaylist.Location = New System.Drawing.Point(280, 0)
+        Me.lblEditMusicPlaylist.Margin = New System.Windows.Forms.Padding(4, 0, 4, 0)
+        Me.lblEditMusicPlaylist.Name = "lblEditMusicPlaylist"
+        Me.lblEditMusicPlaylist.Size = New System.Drawing.Size(146, 16)
+        Me.lblEditMusicPlaylist.TabIndex = 10
+        Me.lblEditMusicPlaylist.TabStop = True
+        Me.lblEditMusicPlaylist.Text = "Edit Music Playlist"
         '
         'cmbVoices
         '
@@ -214,5 +229,6 @@ Partial Class frmMain
     Friend WithEvents cmbVoices As System.Windows.Forms.ComboBox
     Friend WithEvents lblEditCfg As System.Windows.Forms.LinkLabel
     Friend WithEvents pctLogoFenrara As System.Windows.Forms.PictureBox
+    Friend WithEvents lblEditMusicPlaylist As System.Windows.Forms.LinkLabel
 
 End Class

@@ -312,11 +312,18 @@ Public Class frmMain
         ShowSaveCancel()
     End Sub
 
+    Private Sub lblEditMusicPlaylist_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles lblEditMusicPlaylist.LinkClicked
+        CurrentDoing = Doing.editMusicPlaylist
+        txtFile.LoadFile(FILE_MPL, RichTextBoxStreamType.PlainText)
+        ShowSaveCancel()
+    End Sub
+
     Private Sub ShowSaveCancel()
         lblSave.Visible = True
         lblCancel.Visible = True
         lblEditCommands.Visible = False
         lblEditCfg.Visible = False
+        lblEditMusicPlaylist.Visible = False
         txtFile.Visible = True
     End Sub
 
@@ -325,6 +332,7 @@ Public Class frmMain
         lblCancel.Visible = False
         lblEditCommands.Visible = True
         lblEditCfg.Visible = True
+        lblEditMusicPlaylist.Visible = True
         cmbVoices.Visible = False
         txtFile.Visible = False
     End Sub
@@ -346,6 +354,8 @@ Public Class frmMain
                 ' Passing True keeps the voice list from being filled a second time.
                 loadVoices(True)
                 loadLogo()
+            Case Doing.editMusicPlaylist
+                txtFile.SaveFile(FILE_MPL, RichTextBoxStreamType.PlainText)
         End Select
 
         HideSaveCancel()
