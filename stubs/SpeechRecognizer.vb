@@ -125,7 +125,8 @@ Namespace System.Speech.Recognition
         Private Sub Hear(ByVal state As Object)
             Dim heard As String = CStr(state)
             RaiseEvent SpeechHypothesized(Me, New SpeechHypothesizedEventArgs(heard))
-            Dim phrase As String = Grammars.SelectMany(Function(g) g.Phrases).FirstOrDefault(Function(p) String.Equals(p, Grammar.Words(heard), StringComparison.OrdinalIgnoreCase))
+            Dim words As String = Grammar.Words(heard)
+            Dim phrase As String = Grammars.SelectMany(Function(g) g.Phrases).FirstOrDefault(Function(p) String.Equals(p, words, StringComparison.OrdinalIgnoreCase))
             If phrase IsNot Nothing Then
                 RaiseEvent SpeechRecognized(Me, New SpeechRecognizedEventArgs(phrase))
             Else
