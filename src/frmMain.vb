@@ -103,8 +103,8 @@ Public Class frmMain
             Next
         End If
         ' Falls back to the synthesizer's current voice when the configured one is not installed.
-        If Not cmbVoices.FindString(VoiceName) = -1 Then
-            cmbVoices.SelectedItem = VoiceName
+        If Not cmbVoices.FindStringExact(VoiceName) = -1 Then
+            cmbVoices.SelectedIndex = cmbVoices.FindStringExact(VoiceName)
         Else : cmbVoices.SelectedItem = Synth.Voice.Name
         End If
     End Sub
@@ -144,10 +144,10 @@ Public Class frmMain
         Dim phrase As String
         Dim resp As String
         For Each c As String In CommandsList
-            If Trim(c.StartsWith("#")) Then Continue For
-            ' Each non-# line must hold at least five "|" fields, or indexing throws: 0 command
-            ' ("*" for built-in), 1 action key or program path, 2 arguments, 3 spoken name, 4
-            ' reply. This includes blank lines.
+            If Trim(c.StartsWith("#")) OrElse Trim(c) = "" Then Continue For
+            ' Each non-#, non-blank line must hold at least five "|" fields, or indexing throws: 0
+            ' command ("*" for built-in), 1 action key or program path, 2 arguments, 3 spoken name,
+            ' 4 reply.
             name = Trim(c.Split("|")(3))
             ' The match is exact, with one space between the name and the command, which is the
             ' form the grammar produces.
@@ -202,6 +202,9 @@ Public Class frmMain
 
                         Dim sOut As StreamReader = myProcess.StandardOutput
                         Dim sErr As StreamReader = myProcess.StandardError
+                        ' The error stream is drained alongside, so a program that writes much to
+                        ' it does not block with its output still open.
+                        sErr.ReadToEndAsync()
                         ' ReadToEnd blocks until the child closes its standard output, so a
                         ' program that keeps running holds this handler here.
                         Dim resFromApp As String = sOut.ReadToEnd()
@@ -420,7 +423,7 @@ Public Class frmMain
         txtFile.Text = txtFile.Text & ComputerName & plhMiddle
 
         For Each c As String In CommandsList
-            If Trim(c.StartsWith("#")) Then Continue For
+            If Trim(c.StartsWith("#")) OrElse Trim(c) = "" Then Continue For
             ' Names are inserted as-is, so they must not contain characters that XML reserves.
             txtFile.Text = txtFile.Text & "<item>" & Trim(c.Split("|")(3)) & "</item>"
         Next

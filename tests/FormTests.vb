@@ -149,7 +149,7 @@ Public Class FormTests
 
     <Fact>
     Public Sub HeardCommandShowsAndRunsEveryLineWithItsName()
-        File.AppendAllText(Path.Combine(Res, "cmds.dat"), vbLf & "*|root.standby||time|that is all")
+        File.AppendAllText(Path.Combine(Res, "cmds.dat"), vbLf & vbLf & "*|root.standby||time|that is all" & vbLf)
         Start()
         Assert.Matches("^Bruno says: it's [1-9]?[0-9] and [1-9]?[0-9]$", Say("computer time"))
         Assert.Equal("Bruno says: that is all", Heard())
@@ -183,7 +183,7 @@ Public Class FormTests
 
     <Fact>
     Public Sub ProgramCommandsSpeakTheirOutputOrTheError()
-        File.AppendAllText(Path.Combine(Res, "cmds.dat"), vbLf & "x|/bin/echo|out of echo|echo|unused" & vbLf & "x|/nowhere/program||broken|unused")
+        File.AppendAllText(Path.Combine(Res, "cmds.dat"), vbLf & "x|/bin/echo|out of echo|echo|unused" & vbLf & "x|/nowhere/program||broken|unused" & vbLf & "x|/bin/sh|-c ""head -c 200000 /dev/zero >&2; echo done""|noisy|unused")
         Dim expected As String = ""
         Try
             Process.Start(New ProcessStartInfo("/nowhere/program") With {.UseShellExecute = False})
@@ -193,6 +193,7 @@ Public Class FormTests
         Start()
         Assert.Equal("Bruno says: out of echo", Say("computer echo"))
         Assert.Equal("Bruno says: " & expected, Say("computer broken"))
+        Assert.Equal("Bruno says: done", Say("computer noisy"))
     End Sub
 
     <Fact>
