@@ -139,9 +139,9 @@ Public Class frmMain
         End If
 
         Dim cmd As String
-        Dim paramaters As String
+        Dim action As String
         Dim name As String
-        Dim phrase As String
+        Dim arguments As String
         Dim resp As String
         For Each c As String In CommandsList
             If Trim(c.StartsWith("#")) OrElse Trim(c) = "" Then Continue For
@@ -153,11 +153,11 @@ Public Class frmMain
             ' form the grammar produces.
             If text = ComputerName & " " & name Then
                 cmd = Trim(c.Split("|")(0))
-                paramaters = Trim(c.Split("|")(1))
-                phrase = Trim(c.Split("|")(2))
+                action = Trim(c.Split("|")(1))
+                arguments = Trim(c.Split("|")(2))
                 resp = Trim(c.Split("|")(4))
                 If cmd = "*" Then
-                    Select Case paramaters
+                    Select Case action
                         Case "root.standby"
                             CurrentMode = Mode.Standby
                             refreshFormContent()
@@ -186,8 +186,8 @@ Public Class frmMain
                 Else
                     Try
                         Dim myProcess As Process = New Process()
-                        myProcess.StartInfo.FileName = paramaters
-                        myProcess.StartInfo.Arguments = phrase
+                        myProcess.StartInfo.FileName = action
+                        myProcess.StartInfo.Arguments = arguments
                         ' Redirecting the streams needs UseShellExecute off, so the path field
                         ' must name an executable, not a document.
                         myProcess.StartInfo.UseShellExecute = False
@@ -272,11 +272,11 @@ Public Class frmMain
                 pnlEdit.Width = Me.Width - pnlEdit.Left * 2
                 pnlEdit.Height = Me.Height - pnlEdit.Top
 
-                reftreshPnlEditContent()
+                refreshPnlEditContent()
         End Select
     End Sub
 
-    Private Sub reftreshPnlEditContent()
+    Private Sub refreshPnlEditContent()
         ' Same margin rule inside the panel, e.g. 1894 - 4 * 2 = 1886.
         txtFile.Width = pnlEdit.Width - txtFile.Left * 2
         txtFile.Height = pnlEdit.Height - txtFile.Top * 2
