@@ -13,10 +13,10 @@ Public Class frmMain
     ''' The "\..\" steps up from the executable file name, so the files sit in a Resources folder
     ''' beside the executable.
     ''' </summary>
-    Private FILE_CMDS As String = Application.ExecutablePath.ToString & "\..\" & "Resources" & "\" & "cmds.dat"
-    Private FILE_GRA As String = Application.ExecutablePath.ToString & "\..\" & "Resources" & "\" & "gra.grxml"
-    Private FILE_CFG As String = Application.ExecutablePath.ToString & "\..\" & "Resources" & "\" & "cfg.dat"
-    Private FILE_MPL As String = Application.ExecutablePath.ToString & "\..\" & "Resources" & "\" & "mpl.dat"
+    Private FILE_CMDS As String = Application.ExecutablePath & "\..\" & "Resources" & "\" & "cmds.dat"
+    Private FILE_GRA As String = Application.ExecutablePath & "\..\" & "Resources" & "\" & "gra.grxml"
+    Private FILE_CFG As String = Application.ExecutablePath & "\..\" & "Resources" & "\" & "cfg.dat"
+    Private FILE_MPL As String = Application.ExecutablePath & "\..\" & "Resources" & "\" & "mpl.dat"
 
     Public Enum Mode
         Standby
@@ -125,7 +125,7 @@ Public Class frmMain
     Private Sub Reco_SpeechRecognitionRejected(ByVal sender As Object, ByVal e As System.Speech.Recognition.SpeechRecognitionRejectedEventArgs) Handles Reco.SpeechRecognitionRejected
         ' Only a rejected phrase that began with the computer name gets the repeat prompt, so
         ' unrelated speech stays silent.
-        If Trim(e.Result.Text.StartsWith(ComputerName)) Then
+        If e.Result.Text.StartsWith(ComputerName) Then
             Synth.SpeakAsync(RepeatPhrase)
         End If
     End Sub
@@ -144,7 +144,7 @@ Public Class frmMain
         Dim arguments As String
         Dim resp As String
         For Each c As String In CommandsList
-            If Trim(c.StartsWith("#")) OrElse Trim(c) = "" Then Continue For
+            If c.StartsWith("#") OrElse Trim(c) = "" Then Continue For
             ' Each non-#, non-blank line must hold at least five "|" fields, or indexing throws: 0
             ' command ("*" for built-in), 1 action key or program path, 2 arguments, 3 spoken name,
             ' 4 reply.
@@ -423,7 +423,7 @@ Public Class frmMain
         txtFile.Text = txtFile.Text & ComputerName & plhMiddle
 
         For Each c As String In CommandsList
-            If Trim(c.StartsWith("#")) OrElse Trim(c) = "" Then Continue For
+            If c.StartsWith("#") OrElse Trim(c) = "" Then Continue For
             ' Names are inserted as-is, so they must not contain characters that XML reserves.
             txtFile.Text = txtFile.Text & "<item>" & Trim(c.Split("|")(3)) & "</item>"
         Next
@@ -438,7 +438,7 @@ Public Class frmMain
 
         Dim lines() As String = txtFile.Text.Split(vbLf.ToCharArray)
         For Each line As String In lines
-            If Trim(line.StartsWith("#")) Then Continue For
+            If line.StartsWith("#") Then Continue For
             ' Lines are "key|value". Unknown keys are ignored, and a repeated key takes the last
             ' value. Only known keys read field 1, so lines without "|" are harmless unless the
             ' key matches.
